@@ -141,8 +141,11 @@ Partial Public Class USB_DLL
                 TempStr = "Error"
                 GoTo ExitFunction
             Else
+                ' BoardType is a String converted implicitly to Integer here, and this stored
+                ' value is checked and then drives every later choice in the method.
+                TypeofBoardValue = BoardType
                 ' The accepted board types are 1 to 4, 6 to 9, 11 to 14 and 16; any other value
-                ' held in TypeofBoardValue ends the call with "Invalid Type of Board".
+                ' ends the call with "Invalid Type of Board".
                 Select Case TypeofBoardValue
                     Case 1, 2, 3, 4, 6, 7, 8, 9, 11, 12, 13, 14, 16
                         'Good Command
@@ -156,9 +159,6 @@ Partial Public Class USB_DLL
             ' DeviceHandle is text holding the numeric handle; CInt throws if it is not a number.
             FT_Handle = CInt(DeviceHandle)
 
-            ' BoardType is a String converted implicitly to Integer here, and this stored value
-            ' drives every later choice in the method.
-            TypeofBoardValue = BoardType
             Sampling_Rate_Setting = SamplingRate
 
             ' The packet number advances before each command, and the reply is expected to carry

@@ -1,16 +1,120 @@
-' STAND-IN for the sensor interface board: answers each command packet that FT_Write hands it.
+' STAND-IN for the sensor interface board: answers each command packet [number, size, command,
+' data..., 170] that FT_Write hands it, from the registers and values it holds.
 Namespace FTD2XX
-Friend Module Board
+Public Module Board
 
     Private Const EndOfPacket As Byte = &HAA
 
+    ''' <summary>The board type that Version_of_Board reports; a caller may change it.</summary>
+    Public BoardType As Byte = 2
+    Public HardwareVersion As Byte = 3
+    Public FirmwareVersion As Byte = 21
+    Public FirmwareYear As Byte = 6
+    Public FirmwareMonth As Byte = 7
+    ''' <summary>The 24-bit converter reading that the data requests report.</summary>
+    Public Reading As Integer = 10458593
+    Public DisplayText As String = "CALMERA         LOAD 0.000 kN   UNIT kN         PAGE 1          "
+
+    Private ReadOnly Memory(255) As Byte
+    Private ReadOnly EEPROM(255, 1) As Byte
+    Private ReadOnly TEDS(65535) As Byte
+    Private ReadOnly ChannelRegister(255, 255) As Byte
+    Private ReadOnly Backup(255, 255, 1) As Byte
+    Private LoggingCounter As Integer
+    ''' <summary>A reply that the board sends only after the previous one has been read.</summary>
+    Friend Later As Byte() = {}
+
     Friend Function Answer(ByVal Packet As Byte()) As Byte()
-        Dim Number As Byte = Packet(0)
-        Select Case Packet(2)
+        Dim N As Byte = Packet(0)
+        Dim Ack As Byte() = {N, 4, 1, EndOfPacket}
+        Dim Command As Byte = Packet(2)
+        Select Case Command
             Case 1
-                Return {Number, 4, 1, EndOfPacket}
+                Return Ack
+            Case &H81
+                Memory(Packet(3)) = Packet(4)
+                Return Ack
+            Case 128
+                Return {N, 6, 128, Packet(3), Memory(Packet(3)), EndOfPacket}
+            Case &H82
+                Return {N, 7, &H82, Packet(3), EEPROM(Packet(3), 0), EEPROM(Packet(3), 1), EndOfPacket}
+            Case &H83
+                EEPROM(Packet(3), 0) = Packet(4)
+                EEPROM(Packet(3), 1) = Packet(5)
+                Return Ack
+            Case &H84
+                Return {N, 7, &H84, Packet(3), Packet(4), TEDS(Packet(3) * 256 + Packet(4)), EndOfPacket}
+            Case &H85
+                TEDS(Packet(3) * 256 + Packet(4)) = Packet(5)
+                Return Ack
+            Case &H86
+                Return {N, 7, &H86, Packet(3), Packet(4), ChannelRegister(Packet(3), Packet(4)), EndOfPacket}
+            Case &H87
+                ChannelRegister(Packet(3), Packet(4)) = Packet(5)
+                Return Ack
+            Case &H88
+                Dim Page As New List(Of Byte) From {N, 133, &H88, Packet(3)}
+                For i = 0 To 127
+                    Page.Add(EEPROM(i, 1))
+                Next
+                Page.Add(EndOfPacket)
+                Return Page.ToArray()
+            Case AscW("D")
+                Return {N, 8, Command, BoardType, HardwareVersion, FirmwareVersion, CByte((FirmwareYear And 15) * 16 + (FirmwareMonth And 15)), EndOfPacket}
+            Case AscW("E")
+                ' The board acknowledges, restarts, then announces itself with packet number 0.
+                Later = {0, 4, Command, EndOfPacket}
+                Return Ack
+            Case AscW("F")
+                Dim Display As New List(Of Byte) From {N, 68, Command}
+                For Each C As Char In DisplayText.PadRight(64).Substring(0, 64)
+                    Display.Add(CByte(AscW(C) And 255))
+                Next
+                Display.Add(EndOfPacket)
+                Return Display.ToArray()
+            Case AscW("G")
+                Return {N, 7, Command, Memory(Packet(3)), 0, 0, EndOfPacket}
+            Case &H40, &H41, &H42, &H50, &H51, &H52
+                ' Offset, fullscale and normal readings: a sign byte (2 = positive) and three
+                ' value bytes; the channel form (type 9) leaves the sign byte for the channel.
+                Dim Value As Integer = Reading
+                If Command = &H40 Or Command = &H50 Then Value = Reading \ 2
+                Return {N, 8, Command, CByte(If(Command >= &H50, Packet(3), 2)), CByte(Value >> 16 And 255), CByte(Value >> 8 And 255), CByte(Value And 255), EndOfPacket}
+            Case AscW("C"), AscW("S")
+                ' Four samples: three bytes each, four with a leading channel byte for "S".
+                Dim Stream As New List(Of Byte) From {N, 0, Command}
+                For i = 1 To 4
+                    If Command = AscW("S") Then Stream.Add(Packet(3))
+                    Stream.AddRange({CByte(Reading >> 16 And 255), CByte(Reading >> 8 And 255), CByte(Reading And 255)})
+                Next
+                Stream.Add(EndOfPacket)
+                Stream(1) = CByte(Stream.Count)
+                Return Stream.ToArray()
+            Case &H48
+                LoggingCounter += 1
+                Return {N, 12, Command, CByte(LoggingCounter >> 8 And 255), CByte(LoggingCounter And 255), 2, CByte(Reading >> 16 And 255), CByte(Reading >> 8 And 255), CByte(Reading And 255), 0, 0, EndOfPacket}
+            Case &H4B
+                Return {N, 10, Command, 0, Memory(1), Memory(2), 0, Memory(3), Memory(4), EndOfPacket}
+            Case &H49, &H59, &H4A, &H5A
+                ' Create (49/59) and restore (4A/5A) a backup page; the channel forms carry the
+                ' channel byte first.
+                Dim Source As Byte = Packet(Packet(1) - 3)
+                Dim Destination As Byte = Packet(Packet(1) - 2)
+                For i = 0 To 255
+                    If Command = &H49 Or Command = &H59 Then
+                        Backup(Destination, i, 0) = EEPROM(i, 0)
+                        Backup(Destination, i, 1) = EEPROM(i, 1)
+                    Else
+                        EEPROM(i, 0) = Backup(Source, i, 0)
+                        EEPROM(i, 1) = Backup(Source, i, 1)
+                    End If
+                Next
+                Return Ack
+            Case &H20 To &H2D, &H30 To &H3D, 96 To 103
+                ' Setting commands and front-panel keys are taken and acknowledged.
+                Return Ack
             Case Else
-                Return {Number, 5, 77, 0, EndOfPacket}
+                Return {N, 5, 77, 0, EndOfPacket}
         End Select
     End Function
 

@@ -13,13 +13,6 @@ Public Module Declaration
     Public Const SerialNumber As String = "CAL0001"
     Private Const OpenHandle As Integer = 1001
 
-    ''' <summary>The board type that Version_of_Board reports; a caller may change it.</summary>
-    Public BoardType As Byte = 2
-    Public HardwareVersion As Byte = 3
-    Public FirmwareVersion As Byte = 21
-    Public FirmwareYear As Byte = 26
-    Public FirmwareMonth As Byte = 7
-
     Private IsOpen As Boolean
     Private ReadOnly Received As New List(Of Byte)
 
@@ -88,6 +81,10 @@ Public Module Declaration
         BytesReturned = Math.Min(Count, Received.Count)
         Received.CopyTo(0, Buffer, 0, BytesReturned)
         Received.RemoveRange(0, BytesReturned)
+        If Received.Count = 0 Then
+            Received.AddRange(Board.Later)
+            Board.Later = {}
+        End If
         Return FT_OK
     End Function
 
