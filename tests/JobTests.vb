@@ -23,4 +23,21 @@ Public Class JobTests
         Assert.Equal("Device Not Found", Usb.ErrorDescription)
     End Sub
 
+    <Fact>
+    Public Sub Job3_UnitCodeReadBack()
+        Dim Usb = Opened()
+        Assert.Equal("0", Usb.Set_Unit_Code(Usb.DeviceHandle, 12))
+        Assert.Equal("12", Usb.Get_Unit_Code(Usb.DeviceHandle))
+        Assert.Equal("Error", Usb.Set_Unit_Code(Usb.DeviceHandle, 256))
+        Assert.Equal("Invalid Unit Code", Usb.ErrorDescription)
+    End Sub
+
+    <Fact>
+    Public Sub Job8_FastDataRequestJudgesTheGivenBoardType()
+        Dim Usb = Opened()
+        Assert.NotEqual("Error", Usb.Fast_Data_Request(Usb.DeviceHandle, 0, 0, "2", "5", "4"))
+        Assert.Equal("Error", Usb.Fast_Data_Request(Usb.DeviceHandle, 0, 0, "5", "5", "4"))
+        Assert.Equal("Invalid Type of Board", Usb.ErrorDescription)
+    End Sub
+
 End Class
