@@ -110,13 +110,74 @@ Public Module Board
                     End If
                 Next
                 Return Ack
-            Case &H20 To &H2D, &H30 To &H3D, 96 To 103
-                ' Setting commands and front-panel keys are taken and acknowledged.
+            Case &H20
+                If BoardType = 0 Then
+                    Store(124, Packet(3), Packet(4))
+                    EEPROM(122, 0) = Packet(5)
+                Else
+                    EEPROM(104, 1) = Packet(3)
+                    Store(102, Packet(4), Packet(5))
+                End If
+                Return Ack
+            Case &H30
+                ChannelRegister(Packet(3), 104) = Packet(4)
+                ChannelRegister(Packet(3), 103) = Packet(5)
+                ChannelRegister(Packet(3), 102) = Packet(6)
+                Return Ack
+            Case &H23
+                Store(Packet(3), Packet(4), Packet(5))
+                Return Ack
+            Case &H24, &H34
+                ' The current reading becomes the loading point: sign 2 and three value bytes.
+                Dim Point As Integer = Packet(Packet(1) - 2) * 4
+                Dim Bytes As Byte() = {CByte(Reading And 255), CByte(Reading >> 8 And 255), CByte(Reading >> 16 And 255), 2}
+                For i = 0 To 3
+                    If Command = &H34 Then
+                        ChannelRegister(Packet(3), Point + i) = Bytes(i)
+                    Else
+                        EEPROM(Point + (i And 2), 1 - (i And 1)) = Bytes(i)
+                    End If
+                Next
+                Return Ack
+            Case &H25
+                Store(If(BoardType = 0, 80, 64) + 2 * Packet(3), Packet(4), Packet(5))
+                Return Ack
+            Case &H35
+                ChannelRegister(Packet(3), 65 + 2 * Packet(4)) = Packet(5)
+                ChannelRegister(Packet(3), 64 + 2 * Packet(4)) = Packet(6)
+                Return Ack
+            Case &H26, 40, 41
+                ' Sensitivity and bridge, filter, converter settings: one byte each.
+                Dim Register As Integer = If(BoardType = 0, 120, 98)
+                If Command = 40 Then Register = If(BoardType = 0, 120, 96)
+                If Command = 41 Then Register = If(BoardType = 0, 122, 100)
+                EEPROM(Register, If(BoardType = 0 And Command = &H26, 0, 1)) = Packet(3)
+                Return Ack
+            Case &H36, 56, 57
+                ChannelRegister(Packet(3), If(Command = &H36, 98, If(Command = 56, 96, 100))) = Packet(4)
+                Return Ack
+            Case 42, 58
+                Memory(35) = Packet(Packet(1) - 2)
+                Return Ack
+            Case 43
+                EEPROM(126, 1) = Packet(3)
+                Return Ack
+            Case 44, 45
+                ' Digital components and calibration mode: the board answers twice.
+                Later = {N, 4, &H45, EndOfPacket}
+                Return Ack
+            Case 39, 96 To 103
+                ' The load switch and the front-panel keys are taken and acknowledged.
                 Return Ack
             Case Else
                 Return {N, 5, 77, 0, EndOfPacket}
         End Select
     End Function
+
+    Private Sub Store(ByVal Register As Integer, ByVal High As Byte, ByVal Low As Byte)
+        EEPROM(Register, 0) = High
+        EEPROM(Register, 1) = Low
+    End Sub
 
 End Module
 End Namespace
