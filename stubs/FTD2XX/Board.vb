@@ -20,7 +20,6 @@ Public Module Board
     Private ReadOnly TEDS(65535) As Byte
     Private ReadOnly ChannelRegister(255, 255) As Byte
     Private ReadOnly Backup(255, 255, 1) As Byte
-    Private LoggingCounter As Integer
     ''' <summary>A reply that the board sends only after the previous one has been read.</summary>
     Friend Later As Byte() = {}
 
@@ -91,22 +90,23 @@ Public Module Board
                 Stream(1) = CByte(Stream.Count)
                 Return Stream.ToArray()
             Case &H48
-                LoggingCounter += 1
-                Return {N, 12, Command, CByte(LoggingCounter >> 8 And 255), CByte(LoggingCounter And 255), 2, CByte(Reading >> 16 And 255), CByte(Reading >> 8 And 255), CByte(Reading And 255), 0, 0, EndOfPacket}
+                ' The logged sample with the asked counter: the counter and two readings.
+                Return {N, 12, Command, Packet(3), Packet(4), CByte(Reading >> 16 And 255), CByte(Reading >> 8 And 255), CByte(Reading And 255), CByte(Reading >> 16 And 255), CByte(Reading >> 8 And 255), CByte(Reading And 255), EndOfPacket}
             Case &H4B
-                Return {N, 10, Command, 0, Memory(1), Memory(2), 0, Memory(3), Memory(4), EndOfPacket}
+                ' The angle from the memory registers that Reset_Angle clears; the shaft stands still.
+                Dim Angle As Integer = If(BoardType = 8, 128, 45)
+                Return {N, 10, Command, Memory(Angle), Memory(Angle + 1), Memory(Angle + 2), 0, 0, 0, EndOfPacket}
             Case &H49, &H59, &H4A, &H5A
-                ' Create (49/59) and restore (4A/5A) a backup page; the channel forms carry the
-                ' channel byte first.
-                Dim Source As Byte = Packet(Packet(1) - 3)
-                Dim Destination As Byte = Packet(Packet(1) - 2)
+                ' Create (49/59) and restore (4A/5A) a backup page of the EEPROM; the last data
+                ' byte names the backup page, after the other page in the two-page forms.
+                Dim BackupPage As Byte = Packet(Packet(1) - 2)
                 For i = 0 To 255
                     If Command = &H49 Or Command = &H59 Then
-                        Backup(Destination, i, 0) = EEPROM(i, 0)
-                        Backup(Destination, i, 1) = EEPROM(i, 1)
+                        Backup(BackupPage, i, 0) = EEPROM(i, 0)
+                        Backup(BackupPage, i, 1) = EEPROM(i, 1)
                     Else
-                        EEPROM(i, 0) = Backup(Source, i, 0)
-                        EEPROM(i, 1) = Backup(Source, i, 1)
+                        EEPROM(i, 0) = Backup(BackupPage, i, 0)
+                        EEPROM(i, 1) = Backup(BackupPage, i, 1)
                     End If
                 Next
                 Return Ack
