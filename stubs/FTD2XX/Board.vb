@@ -37,9 +37,9 @@ Public Module Board
                 Return {N, 6, 128, Packet(3), Memory(Packet(3)), EndOfPacket}
             Case &H82
                 Return {N, 7, &H82, Packet(3), EEPROM(Packet(3), 0), EEPROM(Packet(3), 1), EndOfPacket}
-            Case &H83
-                EEPROM(Packet(3), 0) = Packet(4)
-                EEPROM(Packet(3), 1) = Packet(5)
+            Case &H83, &H23
+                ' A raw EEPROM write, and a calibration register write that takes the same form.
+                Store(Packet(3), Packet(4), Packet(5))
                 Return Ack
             Case &H84
                 Return {N, 7, &H84, Packet(3), Packet(4), TEDS(Packet(3) * 256 + Packet(4)), EndOfPacket}
@@ -78,20 +78,27 @@ Public Module Board
                 ' value bytes; the channel form (type 9) leaves the sign byte for the channel.
                 Dim Value As Integer = Reading
                 If Command = &H40 Or Command = &H50 Then Value = Reading \ 2
-                Return {N, 8, Command, CByte(If(Command >= &H50, Packet(3), 2)), CByte(Value >> 16 And 255), CByte(Value >> 8 And 255), CByte(Value And 255), EndOfPacket}
+                Dim Reply As New List(Of Byte) From {N, 8, Command, CByte(If(Command >= &H50, Packet(3), 2))}
+                Reply.AddRange(ValueBytes(Value))
+                Reply.Add(EndOfPacket)
+                Return Reply.ToArray()
             Case AscW("C"), AscW("S")
                 ' Four samples: three bytes each, four with a leading channel byte for "S".
                 Dim Stream As New List(Of Byte) From {N, 0, Command}
                 For i = 1 To 4
                     If Command = AscW("S") Then Stream.Add(Packet(3))
-                    Stream.AddRange({CByte(Reading >> 16 And 255), CByte(Reading >> 8 And 255), CByte(Reading And 255)})
+                    Stream.AddRange(ValueBytes(Reading))
                 Next
                 Stream.Add(EndOfPacket)
                 Stream(1) = CByte(Stream.Count)
                 Return Stream.ToArray()
             Case &H48
                 ' The logged sample with the asked counter: the counter and two readings.
-                Return {N, 12, Command, Packet(3), Packet(4), CByte(Reading >> 16 And 255), CByte(Reading >> 8 And 255), CByte(Reading And 255), CByte(Reading >> 16 And 255), CByte(Reading >> 8 And 255), CByte(Reading And 255), EndOfPacket}
+                Dim Sample As New List(Of Byte) From {N, 12, Command, Packet(3), Packet(4)}
+                Sample.AddRange(ValueBytes(Reading))
+                Sample.AddRange(ValueBytes(Reading))
+                Sample.Add(EndOfPacket)
+                Return Sample.ToArray()
             Case &H4B
                 ' The angle from the memory registers that Reset_Angle clears; the shaft stands still.
                 Dim Angle As Integer = If(BoardType = 8, 128, 45)
@@ -124,18 +131,17 @@ Public Module Board
                 ChannelRegister(Packet(3), 103) = Packet(5)
                 ChannelRegister(Packet(3), 102) = Packet(6)
                 Return Ack
-            Case &H23
-                Store(Packet(3), Packet(4), Packet(5))
-                Return Ack
             Case &H24, &H34
-                ' The current reading becomes the loading point: sign 2 and three value bytes.
+                ' The current reading becomes the loading point: sign 2, then high, middle and low,
+                ' from the top register of the point down.
                 Dim Point As Integer = Packet(Packet(1) - 2) * 4
-                Dim Bytes As Byte() = {CByte(Reading And 255), CByte(Reading >> 8 And 255), CByte(Reading >> 16 And 255), 2}
+                Dim Bytes As New List(Of Byte) From {2}
+                Bytes.AddRange(ValueBytes(Reading))
                 For i = 0 To 3
                     If Command = &H34 Then
-                        ChannelRegister(Packet(3), Point + i) = Bytes(i)
+                        ChannelRegister(Packet(3), Point + 3 - i) = Bytes(i)
                     Else
-                        EEPROM(Point + (i And 2), 1 - (i And 1)) = Bytes(i)
+                        EEPROM(Point + 2 - (i And 2), i And 1) = Bytes(i)
                     End If
                 Next
                 Return Ack
@@ -172,6 +178,11 @@ Public Module Board
             Case Else
                 Return {N, 5, 77, 0, EndOfPacket}
         End Select
+    End Function
+
+    ''' <summary>The high, middle and low bytes of a 24-bit value.</summary>
+    Private Function ValueBytes(ByVal Value As Integer) As Byte()
+        Return {CByte(Value >> 16 And 255), CByte(Value >> 8 And 255), CByte(Value And 255)}
     End Function
 
     Private Sub Store(ByVal Register As Integer, ByVal High As Byte, ByVal Low As Byte)
