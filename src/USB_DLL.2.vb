@@ -1149,12 +1149,12 @@ Partial Public Class USB_DLL
                 End If
                 'The channel number does not matter
                 Write_EEPROM_Register(DeviceHandle, &H62, CByte(&HFF), CType(&H0 + Sensitivity * 4 + CType(BridgeResistance, Double), Byte))
-            ' Type 9 writes the same combined byte to register &H62 of the given channel. As in
-            ' the other branches, the bridge resistance is read with the argument 0.
+            ' Type 9 writes the same combined byte to register &H62 of the given channel, keeping
+            ' that channel's bridge resistance.
             Case 9      'Mux, same as above but channel matters
                 '***Determine what the bridge resistance is and rewrites 
                 '   that in the same location between 0 and 3
-                BridgeResistance = Get_Bridge_Resistance(DeviceHandle, 0)
+                BridgeResistance = Get_Bridge_Resistance(DeviceHandle, ChannelNumber)
                 If (BridgeResistance = "Error") Then
                     Return ("Error")
                 End If
@@ -1251,12 +1251,12 @@ Partial Public Class USB_DLL
                 End If
                 'The channel number does not matter
                 Write_EEPROM_Register(DeviceHandle, &H62, CByte(&HFF), CType(0 + CType(Sensitivity, Double) * 4 + BridgeResistance, Byte))
-            ' Type 9 writes the combined byte to channel register &H62 for ChannelNumber, while
-            ' Get_Sensitivity is called with 0.
+            ' Type 9 writes the combined byte to channel register &H62 for ChannelNumber, keeping
+            ' that channel's sensitivity.
             Case 9      'Mux, same as above but channel matters
                 '***Determine what the sensitivity is and rewrites 
                 '   that in the same location 
-                Sensitivity = Get_Sensitivity(DeviceHandle, 0)
+                Sensitivity = Get_Sensitivity(DeviceHandle, ChannelNumber)
                 If (Sensitivity = "Error") Then
                     Return ("Error")
                 End If

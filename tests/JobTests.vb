@@ -105,6 +105,12 @@ Public Class JobTests
         Assert.Equal("0", Usb.Set_Digital_Components(H, 1, 0, 5))
         Usb.Write_EEPROM_Register(H, 152, 0, 9)
         Assert.Equal("9", Usb.Get_Excitation(H))
+        Usb = Opened(9)
+        Usb.Set_Bridge_Resistance(H, 3, 2)
+        Usb.Set_Sensitivity(H, 2, 2)
+        Usb.Set_Sensitivity(H, 1, 1)
+        Usb.Set_Bridge_Resistance(H, 2, 1)
+        Assert.Equal("3 2 2 1", Usb.Get_Bridge_Resistance(H, 2) & " " & Usb.Get_Sensitivity(H, 2) & " " & Usb.Get_Bridge_Resistance(H, 1) & " " & Usb.Get_Sensitivity(H, 1))
     End Sub
 
     <Fact>
