@@ -563,8 +563,8 @@ Partial Public Class USB_DLL
     End Sub
 
     ''' <summary>
-    ''' Completes a split packet. It saves the bytes already in FT_In_Buffer, waits for exactly the
-    ''' bytes still owed by the size byte, and appends them. It then copies the joined packet back
+    ''' Completes a split packet. It saves the bytes already in FT_In_Buffer, waits for the bytes
+    ''' still owed by the size byte, reads just those, and appends them. It then copies the joined packet back
     ''' into FT_In_Buffer and sets PacketSizeReceived to its full length. It expects the size byte
     ''' to be larger than the count already received.
     ''' </summary>
@@ -594,18 +594,18 @@ Partial Public Class USB_DLL
                 ErrorDescription = GetErrorDescription(DeviceStatus)
                 Exit Sub
             End If
-            ' Only an exact match is read; if more than the owed bytes are queued, polling
-            ' continues until the timeout.
-            If FT_RxQ_Bytes = PacketSizeRemaining Then
-                PacketSizeReceived = FT_RxQ_Bytes
-                Read_Data_Bytes(FT_RxQ_Bytes)
+            ' Only the owed bytes are read; stream bytes queued behind them stay for the next
+            ' read.
+            If FT_RxQ_Bytes >= PacketSizeRemaining Then
+                PacketSizeReceived = PacketSizeRemaining
+                Read_Data_Bytes(PacketSizeRemaining)
                 If FT_Status <> 0 Then
                     DeviceStatus = FT_Status
                     ErrorDescription = GetErrorDescription(DeviceStatus)
                     Exit Sub
                 End If
             End If
-        Loop Until FT_RxQ_Bytes = PacketSizeRemaining
+        Loop Until FT_RxQ_Bytes >= PacketSizeRemaining
 
         ' The second read lands at the start of FT_In_Buffer, so it is appended after the saved
         ' part: in the example, indices 0 to 14 go to 25 to 39.

@@ -11,6 +11,7 @@ Public Class JobTests
 
     Public Sub New()
         FTD2XX.Board.BoardType = 2
+        FTD2XX.Board.StreamTransfer = 0
     End Sub
 
     <Fact>
@@ -167,6 +168,8 @@ Public Class JobTests
         Assert.Contains("," & FTD2XX.Board.Reading & ",", Usb.Fast_Data_Request(Usb.DeviceHandle, 0, 0, "2", "5", "4"))
         Assert.Equal("Error", Usb.Fast_Data_Request(Usb.DeviceHandle, 0, 0, "5", "5", "4"))
         Assert.Equal("Invalid Type of Board", Usb.ErrorDescription)
+        FTD2XX.Board.StreamTransfer = 10
+        Assert.Contains("," & FTD2XX.Board.Reading & ",", Usb.Fast_Data_Request(Usb.DeviceHandle, 0, 0, "2", "5", "4"))
     End Sub
 
     <Fact>

@@ -14,6 +14,9 @@ Public Module Board
     ''' <summary>The 24-bit converter reading that the data requests report.</summary>
     Public Reading As Integer = 10458593
     Public DisplayText As String = "CALMERA         LOAD 0.000 kN   UNIT kN         PAGE 1          "
+    ''' <summary>Bytes of a stream reply in its first USB transfer, 0 for all; the rest comes in a
+    ''' later transfer with the next stream reply behind it.</summary>
+    Public StreamTransfer As Integer = 0
 
     Private ReadOnly Memory(255) As Byte
     Private ReadOnly EEPROM(255, 1) As Byte
@@ -91,6 +94,10 @@ Public Module Board
                 Next
                 Stream.Add(EndOfPacket)
                 Stream(1) = CByte(Stream.Count)
+                If StreamTransfer > 0 Then
+                    Later = Stream.Skip(StreamTransfer).Concat(Stream).ToArray()
+                    Return Stream.Take(StreamTransfer).ToArray()
+                End If
                 Return Stream.ToArray()
             Case &H48
                 ' The logged sample with the asked counter: the counter and two readings.
