@@ -635,7 +635,7 @@ Partial Public Class USB_DLL
         ' With a 255 prefix, the size is at index 2 and the packet spans 0 to size, so each source
         ' index is shifted by one; size 6 starts copying at index 7.
         If FT_In_Buffer(0) = 255 Then 'Command Notification Packet
-            For i = FT_In_Buffer(2) To FT_RxQ_Bytes - 1
+            For i = FT_In_Buffer(2) To FT_RxQ_Bytes - 2
                 AdditionalPacket(Temp) = FT_In_Buffer(i + 1)
                 Temp = Temp + 1
             Next

@@ -260,7 +260,7 @@ ErrorDescription = ""
 Open_USB_Device_By_Serial_Number(SerialNumber)
 
 ' Every later step works on the device opened here, so each failure ends the sequence instead of
-' configuring a device that isn't open.
+' configuring a device that isn't open; a failure after the open closes the device again.
 If FT_Status <> 0 Then
 DeviceHandle = 0
 DeviceStatus = FT_Status
@@ -276,6 +276,7 @@ If FT_Status <> 0 Then
 DeviceHandle = 0
 DeviceStatus = FT_Status
 ErrorDescription = GetErrorDescription(DeviceStatus)
+Close_USB_Device()
 Exit Sub
 End If
 '-------------------------------------------------------------------------------
@@ -287,6 +288,7 @@ If FT_Status <> 0 Then
 DeviceHandle = 0
 DeviceStatus = FT_Status
 ErrorDescription = GetErrorDescription(DeviceStatus)
+Close_USB_Device()
 Exit Sub
 End If
 '-------------------------------------------------------------------------------
@@ -298,6 +300,7 @@ If FT_Status <> 0 Then
 DeviceHandle = 0
 DeviceStatus = FT_Status
 ErrorDescription = GetErrorDescription(DeviceStatus)
+Close_USB_Device()
 Exit Sub
 End If
 '-------------------------------------------------------------------------------
@@ -309,6 +312,7 @@ If FT_Status <> 0 Then
 DeviceHandle = 0
 DeviceStatus = FT_Status
 ErrorDescription = GetErrorDescription(DeviceStatus)
+Close_USB_Device()
 Exit Sub
 End If
 '-------------------------------------------------------------------------------
@@ -320,6 +324,7 @@ If FT_Status <> 0 Then
 DeviceHandle = 0
 DeviceStatus = FT_Status
 ErrorDescription = GetErrorDescription(DeviceStatus)
+Close_USB_Device()
 Exit Sub
 End If
 '-------------------------------------------------------------------------------
