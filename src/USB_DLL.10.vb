@@ -116,6 +116,15 @@ Partial Public Class USB_DLL
 
         Loop Until (FT_RxQ_Bytes >= PacketSizeReceived)
 
+        ' A feedback packet is one byte longer than its size byte, so its end byte may still be
+        ' owed.
+        If FT_In_Buffer(0) = 255 And FT_RxQ_Bytes = PacketSizeReceived Then
+            ReadFeedbackPacketEnd(TimeOut)
+            If ErrorDescription <> "" Then
+                Exit Sub
+            End If
+        End If
+
         ' A first byte of 255 marks a feedback packet, so number, size and command sit at indices
         ' 1, 2 and 3 and the payload starts at 4.
         If FT_In_Buffer(0) = 255 Then 'Feedback Packet
@@ -620,6 +629,40 @@ Partial Public Class USB_DLL
         Next i
 
         PacketSizeReceived = PacketSizeFragment + PacketSizeRemaining
+
+    End Sub
+
+    ''' <summary>
+    ''' Completes a feedback packet whose end byte comes in a later transfer. It keeps the bytes
+    ''' already read, waits until TimeOut after LastTickCount for more, and puts the new bytes
+    ''' behind the kept ones, so FT_RxQ_Bytes counts the whole joined read.
+    ''' </summary>
+    Private Sub ReadFeedbackPacketEnd(ByVal TimeOut As Integer)
+
+        Dim Kept As Integer = FT_RxQ_Bytes
+        Array.Copy(FT_In_Buffer, PacketFragment, Kept)
+
+        Do
+            If Environment.TickCount - LastTickCount > TimeOut Then
+                Purge_USB_Device_In()
+                Purge_USB_Device_Out()
+                ErrorDescription = "Timeout Error"
+                Exit Sub
+            End If
+            Get_USB_Device_Status()
+            If FT_Status = 0 And FT_RxQ_Bytes > 0 Then
+                Read_Data_Bytes(FT_RxQ_Bytes)
+            End If
+            If FT_Status <> 0 Then
+                DeviceStatus = FT_Status
+                ErrorDescription = GetErrorDescription(DeviceStatus)
+                Exit Sub
+            End If
+        Loop Until FT_RxQ_Bytes > 0
+
+        Array.Copy(FT_In_Buffer, 0, FT_In_Buffer, Kept, FT_RxQ_Bytes)
+        Array.Copy(PacketFragment, FT_In_Buffer, Kept)
+        FT_RxQ_Bytes = Kept + FT_RxQ_Bytes
 
     End Sub
 

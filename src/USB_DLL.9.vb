@@ -577,6 +577,13 @@ Partial Public Class USB_DLL
 				End If
 			End If
 		Loop Until (FT_RxQ_Bytes >= PacketSizeReceived)
+		' A reply led by FF is one byte longer than its size byte, so its end byte may still be owed.
+		If (FT_In_Buffer(0) = &HFF) And (FT_RxQ_Bytes = PacketSizeReceived) Then
+			ReadFeedbackPacketEnd(TimeOut)
+			If (ErrorDescription <> "") Then
+				Exit Sub
+			End If
+		End If
 		'Make sure the start of packet character for a multipacket is correct.
 		If (FT_In_Buffer(0) = &HFF) Then
 			'Make sure the packet number received is correct.

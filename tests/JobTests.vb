@@ -12,6 +12,7 @@ Public Class JobTests
     Public Sub New()
         FTD2XX.Board.BoardType = 2
         FTD2XX.Board.StreamTransfer = 0
+        FTD2XX.Board.SplitFeedback = False
     End Sub
 
     <Fact>
@@ -22,6 +23,8 @@ Public Class JobTests
         Usb.Open_Device_Connection(Serial)
         Assert.NotEqual("0", Usb.DeviceHandle)
         Assert.Equal("0", Usb.DeviceStatus)
+        Assert.Equal("0", Usb.Slave_Activity_Inquiry(Usb.DeviceHandle))
+        FTD2XX.Board.SplitFeedback = True
         Assert.Equal("0", Usb.Slave_Activity_Inquiry(Usb.DeviceHandle))
         Usb.Close_Device_Connection(Usb.DeviceHandle)
         Assert.Equal("0", Usb.DeviceStatus)

@@ -17,6 +17,9 @@ Public Module Board
     ''' <summary>Bytes of a stream reply in its first USB transfer, 0 for all; the rest comes in a
     ''' later transfer with the next stream reply behind it.</summary>
     Public StreamTransfer As Integer = 0
+    ''' <summary>When True, the board acknowledges with a feedback packet (255 in front) whose end
+    ''' byte comes in a later transfer.</summary>
+    Public SplitFeedback As Boolean = False
 
     Private ReadOnly Memory(255) As Byte
     Private ReadOnly EEPROM(255, 1) As Byte
@@ -32,6 +35,10 @@ Public Module Board
         Dim Command As Byte = Packet(2)
         Select Case Command
             Case 1
+                If SplitFeedback Then
+                    Later = {EndOfPacket}
+                    Return {255, N, 4, 1}
+                End If
                 Return Ack
             Case &H81
                 Memory(Packet(3)) = Packet(4)
