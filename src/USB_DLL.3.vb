@@ -454,17 +454,16 @@ Partial Public Class USB_DLL
         ' rewritten without changing them.
         Select Case TypeofBoardValue
             Case 9
-                ' The read-backs use channel 0 whatever ChannelNumber is, while the write below
-                ' targets ChannelNumber.
-                NumberOfActiveChannels = Get_Number_of_Active_Channels(DeviceHandle, 0)
+                ' The read-backs and the write below all use ChannelNumber.
+                NumberOfActiveChannels = Get_Number_of_Active_Channels(DeviceHandle, ChannelNumber)
                 If NumberOfActiveChannels = "Error" Then
                     Return ("Error")
                 End If
-                TypeOfCalibration = Get_Type_of_Calibration(DeviceHandle, 0)
+                TypeOfCalibration = Get_Type_of_Calibration(DeviceHandle, ChannelNumber)
                 If TypeOfCalibration = "Error" Then
                     Return ("Error")
                 End If
-                ActivePageNumber = Get_Active_Page_Number(DeviceHandle, 0)
+                ActivePageNumber = Get_Active_Page_Number(DeviceHandle, ChannelNumber)
                 If ActivePageNumber = "Error" Then
                     Return ("Error")
                 End If
@@ -537,16 +536,16 @@ Partial Public Class USB_DLL
             Case 9
                 ' The parameter NumberOfActiveChannels hides the field, so the caller's new count
                 ' is what gets packed. Crosstalk, calibration type and page number are read back
-                ' from channel 0.
-                CrossTalk = Get_CrossTalk(DeviceHandle, 0)
+                ' from the channel that is written.
+                CrossTalk = Get_CrossTalk(DeviceHandle, ChannelNumber)
                 If CrossTalk = "Error" Then
                     Return ("Error")
                 End If
-                TypeOfCalibration = Get_Type_of_Calibration(DeviceHandle, 0)
+                TypeOfCalibration = Get_Type_of_Calibration(DeviceHandle, ChannelNumber)
                 If TypeOfCalibration = "Error" Then
                     Return ("Error")
                 End If
-                ActivePageNumber = Get_Active_Page_Number(DeviceHandle, 0)
+                ActivePageNumber = Get_Active_Page_Number(DeviceHandle, ChannelNumber)
                 If ActivePageNumber = "Error" Then
                     Return ("Error")
                 End If
@@ -616,15 +615,15 @@ Partial Public Class USB_DLL
             Case 9
                 ' Crosstalk, channel count and page number are read back so they keep their values
                 ' through the rewrite; only the calibration type comes from the caller.
-                CrossTalk = Get_CrossTalk(DeviceHandle, 0)
+                CrossTalk = Get_CrossTalk(DeviceHandle, ChannelNumber)
                 If CrossTalk = "Error" Then
                     Return ("Error")
                 End If
-                NumberOfActiveChannels = Get_Number_of_Active_Channels(DeviceHandle, 0)
+                NumberOfActiveChannels = Get_Number_of_Active_Channels(DeviceHandle, ChannelNumber)
                 If NumberOfActiveChannels = "Error" Then
                     Return ("Error")
                 End If
-                ActivePageNumber = Get_Active_Page_Number(DeviceHandle, 0)
+                ActivePageNumber = Get_Active_Page_Number(DeviceHandle, ChannelNumber)
                 If ActivePageNumber = "Error" Then
                     Return ("Error")
                 End If

@@ -16,9 +16,9 @@ Partial Public Class USB_DLL
 
     ''' <summary>
     ''' Builds a configuration word from the board's current cross-talk, calibration-type and
-    ''' active-channel settings plus the new page, so only the page bits change. The settings are
-    ''' always read from channel 0, while ChannelNumber only addresses the board-9 write. Returns
-    ''' "0" on success.
+    ''' active-channel settings plus the new page, so only the page bits change. On board 9 the
+    ''' settings are read from, and the word written to, channel ChannelNumber. Returns "0" on
+    ''' success.
     ''' </summary>
     Public Function Set_Active_Page_Number(ByVal DeviceHandle As String, ByVal ActivePageNumber As Integer, Optional ByVal ChannelNumber As Byte = 0) As String 'This sub set the active EEPROM page for FC22. All calibration values will be stored in page 0 of EEPROM
         ' In virtual mode the integer 0 becomes the string "0", the same as a real success.
@@ -50,17 +50,17 @@ Partial Public Class USB_DLL
             Case 9
                 ' Each getter returns "Error" on failure, and the routine stops before any write,
                 ' so the board is never sent a half-built word.
-                CrossTalk = Get_CrossTalk(DeviceHandle, 0)
+                CrossTalk = Get_CrossTalk(DeviceHandle, ChannelNumber)
                 If CrossTalk = "Error" Then
                     Set_Active_Page_Number = "Error"
                     Exit Function
                 End If
-                NumberOfActiveChannels = Get_Number_of_Active_Channels(DeviceHandle, 0)
+                NumberOfActiveChannels = Get_Number_of_Active_Channels(DeviceHandle, ChannelNumber)
                 If NumberOfActiveChannels = "Error" Then
                     Set_Active_Page_Number = "Error"
                     Exit Function
                 End If
-                TypeOfCalibration = Get_Type_of_Calibration(DeviceHandle, 0)
+                TypeOfCalibration = Get_Type_of_Calibration(DeviceHandle, ChannelNumber)
                 If TypeOfCalibration = "Error" Then
                     Set_Active_Page_Number = "Error"
                     Exit Function

@@ -145,6 +145,10 @@ Public Class JobTests
         Assert.Equal("1", Usb.Get_Type_of_Calibration(H))
         Assert.Equal("0", Usb.Set_Number_of_Active_Channels(H, 2))
         Assert.Equal("2", Usb.Get_Number_of_Active_Channels(H))
+        Usb = Opened(9)
+        Usb.Set_Type_of_Calibration(H, 1, 2)
+        Usb.Set_Number_of_Active_Channels(H, 3, 2)
+        Assert.Equal("1 3", Usb.Get_Type_of_Calibration(H, 2) & " " & Usb.Get_Number_of_Active_Channels(H, 2))
     End Sub
 
     <Fact>
