@@ -573,9 +573,9 @@ Partial Public Class USB_DLL
 
     ''' <summary>
     ''' Completes a split packet. It saves the bytes already in FT_In_Buffer, waits for the bytes
-    ''' still owed by the size byte, reads just those, and appends them. It then copies the joined packet back
-    ''' into FT_In_Buffer and sets PacketSizeReceived to its full length. It expects the size byte
-    ''' to be larger than the count already received.
+    ''' still owed by the size byte, reads just those, and appends them. It then copies the joined
+    ''' packet back into FT_In_Buffer and sets PacketSizeReceived to its full length. It expects
+    ''' the size byte to be larger than the count already received.
     ''' </summary>
     Private Sub ReadFastPacketFragment(ByVal TimeOut As Double)
 
