@@ -7,7 +7,7 @@
 ' public method returns text: a number on success, "Error" on failure. With VirtualMode set,
 ' nothing reaches the device.
 Option Explicit On
-Imports FTD2XX.Module
+Imports CALMERA.ModuleFTD2XX
 Imports FTD2XX.Declaration
 Partial Public Class USB_DLL
 
