@@ -45,7 +45,7 @@ Partial Public Class USB_DLL
                 'Timeout Error
                 If FT_RxQ_Bytes >= 4 Then
                     Read_Data_Bytes(FT_RxQ_Bytes)
-                    If FT_Status <> 0 Then
+                    If FT_Status <> FT_OK Then
                         DeviceStatus = FT_Status
                         ErrorDescription = GetErrorDescription(DeviceStatus)
                         Exit Sub
@@ -95,7 +95,7 @@ Partial Public Class USB_DLL
             ' Polls the queued byte count into FT_RxQ_Bytes; the bytes are read in one call only
             ' once the whole expected length is queued.
             Get_USB_Device_Status()
-            If FT_Status <> 0 Then
+            If FT_Status <> FT_OK Then
                 DeviceStatus = FT_Status
                 ErrorDescription = GetErrorDescription(DeviceStatus)
                 Exit Sub
@@ -106,7 +106,7 @@ Partial Public Class USB_DLL
                     Console.WriteLine("Time Elapsed = " & Environment.TickCount - LastTickCount)
                     Console.WriteLine("Received Bytes = " & FT_RxQ_Bytes)
 
-                    If FT_Status <> 0 Then
+                    If FT_Status <> FT_OK Then
                         DeviceStatus = FT_Status
                         ErrorDescription = GetErrorDescription(DeviceStatus)
                         Exit Sub
@@ -456,7 +456,7 @@ Partial Public Class USB_DLL
                 Exit Sub
             End If
             Get_USB_Device_Status()
-            If FT_Status <> 0 Then
+            If FT_Status <> FT_OK Then
                 DeviceStatus = FT_Status
                 ErrorDescription = GetErrorDescription(DeviceStatus)
                 Exit Sub
@@ -467,7 +467,7 @@ Partial Public Class USB_DLL
             If (FT_RxQ_Bytes - 4) Mod NumBytes = 0 And FT_RxQ_Bytes >= 4 Then
                 PacketSizeReceived = FT_RxQ_Bytes
                 Read_Data_Bytes(FT_RxQ_Bytes)
-                If FT_Status <> 0 Then
+                If FT_Status <> FT_OK Then
                     DeviceStatus = FT_Status
                     ErrorDescription = GetErrorDescription(DeviceStatus)
                     Exit Sub
@@ -598,7 +598,7 @@ Partial Public Class USB_DLL
                 Exit Sub
             End If
             Get_USB_Device_Status()
-            If FT_Status <> 0 Then
+            If FT_Status <> FT_OK Then
                 DeviceStatus = FT_Status
                 ErrorDescription = GetErrorDescription(DeviceStatus)
                 Exit Sub
@@ -608,7 +608,7 @@ Partial Public Class USB_DLL
             If FT_RxQ_Bytes >= PacketSizeRemaining Then
                 PacketSizeReceived = PacketSizeRemaining
                 Read_Data_Bytes(PacketSizeRemaining)
-                If FT_Status <> 0 Then
+                If FT_Status <> FT_OK Then
                     DeviceStatus = FT_Status
                     ErrorDescription = GetErrorDescription(DeviceStatus)
                     Exit Sub
@@ -650,10 +650,10 @@ Partial Public Class USB_DLL
                 Exit Sub
             End If
             Get_USB_Device_Status()
-            If FT_Status = 0 And FT_RxQ_Bytes > 0 Then
+            If FT_Status = FT_OK And FT_RxQ_Bytes > 0 Then
                 Read_Data_Bytes(FT_RxQ_Bytes)
             End If
-            If FT_Status <> 0 Then
+            If FT_Status <> FT_OK Then
                 DeviceStatus = FT_Status
                 ErrorDescription = GetErrorDescription(DeviceStatus)
                 Exit Sub

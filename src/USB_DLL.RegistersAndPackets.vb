@@ -406,7 +406,7 @@ Partial Public Class USB_DLL
 		WriteStatus = ""
 		'Make sure there is not a physical error with the device.
 		Get_USB_Device_Status()
-		If (FT_Status <> 0) Then 'An error occured with the device.
+		If (FT_Status <> FT_OK) Then 'An error occured with the device.
 			DeviceStatus = CStr(FT_Status)
 			ErrorDescription = GetErrorDescription(DeviceStatus)
 			Exit Sub
@@ -463,7 +463,7 @@ Partial Public Class USB_DLL
 		' Exactly PacketSize bytes of FT_Out_Buffer are written; WriteStatus becomes "Finished"
 		' only when FT_Status is 0.
 		Write_Data_Bytes(PacketSize)
-		If (FT_Status <> 0) Then
+		If (FT_Status <> FT_OK) Then
 			DeviceStatus = CStr(FT_Status)
 			ErrorDescription = GetErrorDescription(DeviceStatus)
 			Exit Sub
@@ -518,7 +518,7 @@ Partial Public Class USB_DLL
 			If ((Environment.TickCount - LastTickCount) > TimeOut) Then
 				If (FT_RxQ_Bytes >= 4) Then
 					Read_Data_Bytes(FT_RxQ_Bytes)
-					If (FT_Status <> 0) Then 'An error occured with the device.
+					If (FT_Status <> FT_OK) Then 'An error occured with the device.
 						DeviceStatus = CStr(FT_Status)
 						ErrorDescription = GetErrorDescription(DeviceStatus)
 						Exit Sub
@@ -561,7 +561,7 @@ Partial Public Class USB_DLL
 			' Each pass re-queries the device, and the loop ends once FT_RxQ_Bytes, read after
 			' this call, reaches the expected size.
 			Get_USB_Device_Status()
-			If (FT_Status <> 0) Then 'An error occured with the device.
+			If (FT_Status <> FT_OK) Then 'An error occured with the device.
 				DeviceStatus = CStr(FT_Status)
 				ErrorDescription = GetErrorDescription(DeviceStatus)
 				Exit Sub
@@ -570,7 +570,7 @@ Partial Public Class USB_DLL
 			' fills FT_In_Buffer.
 			If (FT_RxQ_Bytes >= PacketSizeReceived) Then
 				Read_Data_Bytes(FT_RxQ_Bytes)
-				If (FT_Status <> 0) Then 'An error occured with the device.
+				If (FT_Status <> FT_OK) Then 'An error occured with the device.
 					DeviceStatus = CStr(FT_Status)
 					ErrorDescription = GetErrorDescription(DeviceStatus)
 					Exit Sub

@@ -261,7 +261,7 @@ Open_USB_Device_By_Serial_Number(SerialNumber)
 
 ' Every later step works on the device opened here, so each failure ends the sequence instead of
 ' configuring a device that isn't open; a failure after the open closes the device again.
-If FT_Status <> 0 Then
+If FT_Status <> FT_OK Then
 DeviceHandle = 0
 DeviceStatus = FT_Status
 ErrorDescription = GetErrorDescription(DeviceStatus)
@@ -272,7 +272,7 @@ End If
 '-------------------------------------------------------------------------------
 Get_USB_Device_Info()
 
-If FT_Status <> 0 Then
+If FT_Status <> FT_OK Then
 DeviceHandle = 0
 DeviceStatus = FT_Status
 ErrorDescription = GetErrorDescription(DeviceStatus)
@@ -284,7 +284,7 @@ End If
 '-------------------------------------------------------------------------------
 Get_USB_Device_Status()
 
-If FT_Status <> 0 Then
+If FT_Status <> FT_OK Then
 DeviceHandle = 0
 DeviceStatus = FT_Status
 ErrorDescription = GetErrorDescription(DeviceStatus)
@@ -296,7 +296,7 @@ End If
 '-------------------------------------------------------------------------------
 Set_USB_Device_Timeouts(500, 500)
 
-If FT_Status <> 0 Then
+If FT_Status <> FT_OK Then
 DeviceHandle = 0
 DeviceStatus = FT_Status
 ErrorDescription = GetErrorDescription(DeviceStatus)
@@ -308,7 +308,7 @@ End If
 '-------------------------------------------------------------------------------
 Set_USB_Device_Parameters(8, 8)
 
-If FT_Status <> 0 Then
+If FT_Status <> FT_OK Then
 DeviceHandle = 0
 DeviceStatus = FT_Status
 ErrorDescription = GetErrorDescription(DeviceStatus)
@@ -320,7 +320,7 @@ End If
 '-------------------------------------------------------------------------------
 Set_USB_Device_Latency_Timer(1)
 
-If FT_Status <> 0 Then
+If FT_Status <> FT_OK Then
 DeviceHandle = 0
 DeviceStatus = FT_Status
 ErrorDescription = GetErrorDescription(DeviceStatus)
@@ -354,7 +354,7 @@ FT_Handle = DeviceHandle
 ' arguments.
 Close_USB_Device()
 
-If FT_Status <> 0 Then
+If FT_Status <> FT_OK Then
 DeviceStatus = FT_Status
 ErrorDescription = GetErrorDescription(DeviceStatus)
 Exit Sub
