@@ -82,11 +82,11 @@ Partial Public Class USB_DLL
             ' The virtual row uses the same eight-field layout as a hardware row, with a batch
             ' count of 1.
             TempStr = TempStr + CStr(FastDataLoggingCounter(DeviceNumber, 0)) + DelimitedChar
-            TempStr = TempStr + CStr(1) + DelimitedChar
+            TempStr = TempStr + "1" + DelimitedChar
             TempStr = TempStr + CStr(VirtualNormalDataRequest) + DelimitedChar
-            TempStr = TempStr + CStr("") + DelimitedChar
-            TempStr = TempStr + CStr("") + DelimitedChar
-            TempStr = TempStr + CStr("") + DelimitedChar
+            TempStr = TempStr + "" + DelimitedChar
+            TempStr = TempStr + "" + DelimitedChar
+            TempStr = TempStr + "" + DelimitedChar
             TempStr = TempStr + CStr(DateAndTime) + DelimitedChar
             TempStr = TempStr + CStr(DateAndTime) + DelimitedChar2
             FastDataLoggingCounter(DeviceNumber, 0) = (FastDataLoggingCounter(DeviceNumber, 0)) + 1
@@ -95,37 +95,37 @@ Partial Public Class USB_DLL
             ' "15". SamplingRate is compared as text, so a value outside "0" to "15", or one such
             ' as "01", matches no case and returns without waiting.
             Select Case SamplingRate
-                Case (CStr(0))
+                Case "0"
                     Delay2(400)
-                Case (CStr(1))
+                Case "1"
                     Delay2(100)
-                Case (CStr(2))
+                Case "2"
                     Delay2(50)
-                Case (CStr(3))
+                Case "3"
                     Delay2(40)
-                Case (CStr(4))
-                    Delay2(33.333333333333336)
-                Case (CStr(5))
+                Case "4"
+                    Delay2(1000 / 30)
+                Case "5"
                     Delay2(20)
-                Case (CStr(6))
-                    Delay2(16.666666666666668)
-                Case (CStr(7))
+                Case "6"
+                    Delay2(1000 / 60)
+                Case "7"
                     Delay2(12.5)
-                Case (CStr(8))
+                Case "8"
                     Delay2(10)
-                Case (CStr(9))
-                    Delay2(6.666666666666667)
-                Case (CStr(10))
+                Case "9"
+                    Delay2(1000 / 150)
+                Case "10"
                     Delay2(5)
-                Case (CStr(11))
+                Case "11"
                     Delay2(4)
-                Case (CStr(12))
-                    Delay2(3.3333333333333335)
-                Case (CStr(13))
+                Case "12"
+                    Delay2(1000 / 300)
+                Case "13"
                     Delay2(2)
-                Case (CStr(14))
-                    Delay2(1.3333333333333333)
-                Case (CStr(15))
+                Case "14"
+                    Delay2(1000 / 750)
+                Case "15"
                     Delay2(1)
             End Select
 
@@ -262,9 +262,9 @@ Partial Public Class USB_DLL
                                         TempStr = TempStr + CStr(FastDataLoggingCounter(DeviceNumber, 0)) + DelimitedChar
                                         TempStr = TempStr + CStr((PacketSizeReceived - 4) / 3) + DelimitedChar
                                         TempStr = TempStr + CStr(Calculate_ADC_Value_Fast_Data_Request(Data1, Data2, Data3)) + DelimitedChar
-                                        TempStr = TempStr + CStr("") + DelimitedChar
-                                        TempStr = TempStr + CStr("") + DelimitedChar
-                                        TempStr = TempStr + CStr("") + DelimitedChar
+                                        TempStr = TempStr + "" + DelimitedChar
+                                        TempStr = TempStr + "" + DelimitedChar
+                                        TempStr = TempStr + "" + DelimitedChar
                                         TempStr = TempStr + CStr(DateAndTime) + DelimitedChar
                                         TempStr = TempStr + CStr(DateAndTime) + DelimitedChar2
                                         FastDataLoggingCounter(DeviceNumber, 0) = (FastDataLoggingCounter(DeviceNumber, 0)) + 1
@@ -288,9 +288,9 @@ Partial Public Class USB_DLL
                                         TempStr = TempStr + CStr(FastDataLoggingCounter(DeviceNumber, 0)) + DelimitedChar
                                         TempStr = TempStr + CStr((PacketSizeReceived - 4) / 2) + DelimitedChar
                                         TempStr = TempStr + CStr(Calculate_ADC_Value_Fast_Data_Request2(Data1, Data2)) + DelimitedChar
-                                        TempStr = TempStr + CStr("") + DelimitedChar
-                                        TempStr = TempStr + CStr("") + DelimitedChar
-                                        TempStr = TempStr + CStr("") + DelimitedChar
+                                        TempStr = TempStr + "" + DelimitedChar
+                                        TempStr = TempStr + "" + DelimitedChar
+                                        TempStr = TempStr + "" + DelimitedChar
                                         TempStr = TempStr + CStr(DateAndTime) + DelimitedChar
                                         TempStr = TempStr + CStr(DateAndTime) + DelimitedChar2
                                         FastDataLoggingCounter(DeviceNumber, 0) = (FastDataLoggingCounter(DeviceNumber, 0)) + 1
@@ -317,9 +317,9 @@ Partial Public Class USB_DLL
                                         TempStr = TempStr + CStr(FastDataLoggingCounter(DeviceNumber, 0)) + DelimitedChar
                                         TempStr = TempStr + CStr((PacketSizeReceived - 4) / 3) + DelimitedChar
                                         TempStr = TempStr + CStr(Calculate_ADC_Value_Fast_Data_Request(Data1, Data2, Data3)) + DelimitedChar
-                                        TempStr = TempStr + CStr("") + DelimitedChar
-                                        TempStr = TempStr + CStr("") + DelimitedChar
-                                        TempStr = TempStr + CStr("") + DelimitedChar
+                                        TempStr = TempStr + "" + DelimitedChar
+                                        TempStr = TempStr + "" + DelimitedChar
+                                        TempStr = TempStr + "" + DelimitedChar
                                         TempStr = TempStr + CStr(DateAndTime) + DelimitedChar
                                         TempStr = TempStr + CStr(DateAndTime) + DelimitedChar2
                                         FastDataLoggingCounter(DeviceNumber, 0) = (FastDataLoggingCounter(DeviceNumber, 0)) + 1
@@ -339,9 +339,9 @@ Partial Public Class USB_DLL
                                         TempStr = TempStr + CStr(FastDataLoggingCounter(DeviceNumber, 0)) + DelimitedChar
                                         TempStr = TempStr + CStr((PacketSizeReceived - 4) / 2) + DelimitedChar
                                         TempStr = TempStr + CStr(Calculate_ADC_Value_Fast_Data_Request2(Data1, Data2)) + DelimitedChar
-                                        TempStr = TempStr + CStr("") + DelimitedChar
-                                        TempStr = TempStr + CStr("") + DelimitedChar
-                                        TempStr = TempStr + CStr("") + DelimitedChar
+                                        TempStr = TempStr + "" + DelimitedChar
+                                        TempStr = TempStr + "" + DelimitedChar
+                                        TempStr = TempStr + "" + DelimitedChar
                                         TempStr = TempStr + CStr(DateAndTime) + DelimitedChar
                                         TempStr = TempStr + CStr(DateAndTime) + DelimitedChar2
                                         FastDataLoggingCounter(DeviceNumber, 0) = (FastDataLoggingCounter(DeviceNumber, 0)) + 1
@@ -366,9 +366,9 @@ Partial Public Class USB_DLL
                                     TempStr = TempStr + CStr(FastDataLoggingCounter(DeviceNumber, 0)) + DelimitedChar
                                     TempStr = TempStr + CStr((PacketSizeReceived - 4) / 3) + DelimitedChar
                                     TempStr = TempStr + CStr(Calculate_ADC_Value_Fast_Data_Request(Data1, Data2, Data3)) + DelimitedChar
-                                    TempStr = TempStr + CStr("") + DelimitedChar
-                                    TempStr = TempStr + CStr("") + DelimitedChar
-                                    TempStr = TempStr + CStr("") + DelimitedChar
+                                    TempStr = TempStr + "" + DelimitedChar
+                                    TempStr = TempStr + "" + DelimitedChar
+                                    TempStr = TempStr + "" + DelimitedChar
                                     TempStr = TempStr + CStr(DateAndTime) + DelimitedChar
                                     TempStr = TempStr + CStr(DateAndTime) + DelimitedChar2
                                     FastDataLoggingCounter(DeviceNumber, 0) = (FastDataLoggingCounter(DeviceNumber, 0)) + 1
@@ -399,9 +399,9 @@ Partial Public Class USB_DLL
                                         TempStr = TempStr + CStr((PacketSizeReceived - 4) / 4) + DelimitedChar
                                         TempStr = TempStr + CStr(Data1) + DelimitedChar
                                         TempStr = TempStr + CStr(Calculate_ADC_Value_Fast_Data_Request(Data2, Data3, Data4)) + DelimitedChar
-                                        TempStr = TempStr + CStr("") + DelimitedChar
-                                        TempStr = TempStr + CStr("") + DelimitedChar
-                                        TempStr = TempStr + CStr("") + DelimitedChar
+                                        TempStr = TempStr + "" + DelimitedChar
+                                        TempStr = TempStr + "" + DelimitedChar
+                                        TempStr = TempStr + "" + DelimitedChar
                                         TempStr = TempStr + CStr(DateAndTime) + DelimitedChar
                                         TempStr = TempStr + CStr(DateAndTime) + DelimitedChar2
                                         FastDataLoggingCounter(DeviceNumber, Data1) = (FastDataLoggingCounter(DeviceNumber, Data1)) + 1
@@ -426,9 +426,9 @@ Partial Public Class USB_DLL
                                         TempStr = TempStr + CStr((PacketSizeReceived - 4) / 3) + DelimitedChar
                                         TempStr = TempStr + CStr(Data1) + DelimitedChar
                                         TempStr = TempStr + CStr(Calculate_ADC_Value_Fast_Data_Request2(Data2, Data3)) + DelimitedChar
-                                        TempStr = TempStr + CStr("") + DelimitedChar
-                                        TempStr = TempStr + CStr("") + DelimitedChar
-                                        TempStr = TempStr + CStr("") + DelimitedChar
+                                        TempStr = TempStr + "" + DelimitedChar
+                                        TempStr = TempStr + "" + DelimitedChar
+                                        TempStr = TempStr + "" + DelimitedChar
                                         TempStr = TempStr + CStr(DateAndTime) + DelimitedChar
                                         TempStr = TempStr + CStr(DateAndTime) + DelimitedChar2
                                         FastDataLoggingCounter(DeviceNumber, Data1) = (FastDataLoggingCounter(DeviceNumber, Data1)) + 1

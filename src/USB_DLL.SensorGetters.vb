@@ -168,7 +168,7 @@ Partial Public Class USB_DLL
         If (WriteStatus = "Finished") And (ReadStatus = "Finished") Then
             Select Case TypeofBoardValue
                 Case 0
-                    Get_ADC_PGA_Setting = CStr(0)
+                    Get_ADC_PGA_Setting = "0"
                     Exit Function
                 Case 1, 2, 3, 4, 6, 7, 8, 9, 11, 12, 13, 14, 16
                     MemoryLocation1 = 100

@@ -471,7 +471,7 @@ Partial Public Class USB_DLL
                 ' Both parts are held as text, so they are converted to Double for the comparison
                 ' and the rebuild.
                 If (CType(Sampling_Rate_Setting, Double) > 11) Then
-                    Sampling_Rate_Setting = CStr(11)
+                    Sampling_Rate_Setting = "11"
                 End If
                 ' The rebuilt value overwrites the parameter, so Data1 below receives the reshaped
                 ' byte.
