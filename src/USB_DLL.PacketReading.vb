@@ -309,9 +309,8 @@ Partial Public Class USB_DLL
 
         PacketReceived = ""
         For i = 0 To PacketSizeReceived - 1
-            ' The byte passes through its decimal text, which VB converts back to a number for
-            ' Hex. Hex returns no leading zero, so single digits are padded below.
-            Dim TempHex As String = Hex(FT_In_Buffer(i).ToString)
+            ' Hex returns no leading zero, so single digits are padded below.
+            Dim TempHex As String = Hex(FT_In_Buffer(i))
             If TempHex.Length < 1 Then
                 TempHex = "00"
             ElseIf TempHex.Length < 2 Then
@@ -344,40 +343,40 @@ Partial Public Class USB_DLL
             ' Bytes 0 to 31 are moved up by 256 to characters U+0100 to U+011F, so no control
             ' character lands in the line text; byte 5 becomes ChrW(261). Other bytes map to the
             ' character with the same code.
-            If FT_In_Buffer(i).ToString >= 0 And FT_In_Buffer(i).ToString <= 31 Then
-                TempChar = ChrW(FT_In_Buffer(i).ToString + 256)
+            If FT_In_Buffer(i) >= 0 And FT_In_Buffer(i) <= 31 Then
+                TempChar = ChrW(FT_In_Buffer(i) + 256)
             Else
-                TempChar = ChrW(FT_In_Buffer(i).ToString)
+                TempChar = ChrW(FT_In_Buffer(i))
             End If
             LCDLine1 += TempChar
         Next
 
         For i = StartIndex + 16 To StartIndex + 31
             Dim TempChar As String
-            If FT_In_Buffer(i).ToString >= 0 And FT_In_Buffer(i).ToString <= 31 Then
-                TempChar = ChrW(FT_In_Buffer(i).ToString + 256)
+            If FT_In_Buffer(i) >= 0 And FT_In_Buffer(i) <= 31 Then
+                TempChar = ChrW(FT_In_Buffer(i) + 256)
             Else
-                TempChar = ChrW(FT_In_Buffer(i).ToString)
+                TempChar = ChrW(FT_In_Buffer(i))
             End If
             LCDLine2 += TempChar
         Next
 
         For i = StartIndex + 32 To StartIndex + 47
             Dim TempChar As String
-            If FT_In_Buffer(i).ToString >= 0 And FT_In_Buffer(i).ToString <= 31 Then
-                TempChar = ChrW(FT_In_Buffer(i).ToString + 256)
+            If FT_In_Buffer(i) >= 0 And FT_In_Buffer(i) <= 31 Then
+                TempChar = ChrW(FT_In_Buffer(i) + 256)
             Else
-                TempChar = ChrW(FT_In_Buffer(i).ToString)
+                TempChar = ChrW(FT_In_Buffer(i))
             End If
             LCDLine3 += TempChar
         Next
 
         For i = StartIndex + 48 To StartIndex + 63
             Dim TempChar As String
-            If FT_In_Buffer(i).ToString >= 0 And FT_In_Buffer(i).ToString <= 31 Then
-                TempChar = ChrW(FT_In_Buffer(i).ToString + 256)
+            If FT_In_Buffer(i) >= 0 And FT_In_Buffer(i) <= 31 Then
+                TempChar = ChrW(FT_In_Buffer(i) + 256)
             Else
-                TempChar = ChrW(FT_In_Buffer(i).ToString)
+                TempChar = ChrW(FT_In_Buffer(i))
             End If
             LCDLine4 += TempChar
         Next

@@ -479,9 +479,8 @@ Partial Public Class USB_DLL
 		End If
 		PacketSent = ""
 		For Counter As Integer = 0 To PacketSize - 1
-			' Hex on the decimal text converts it back to a number, so 170 gives "AA" and 5 gives
-			' "5", padded below to "05".
-			Dim TempString As String = Hex(FT_Out_Buffer(Counter).ToString) 'Convert to Hex
+			' Hex gives 170 as "AA" and 5 as "5", padded below to "05".
+			Dim TempString As String = Hex(FT_Out_Buffer(Counter)) 'Convert to Hex
 			If (TempString.Length < 1) Then
 				TempString = "00"
 			ElseIf (TempString.Length < 2) Then
