@@ -1148,7 +1148,7 @@ Partial Public Class USB_DLL
                     Return ("Error")
                 End If
                 'The channel number does not matter
-                Write_EEPROM_Register(DeviceHandle, &H62, CByte(&HFF), CType(&H0 + Sensitivity * 4 + CType(BridgeResistance, Double), Byte))
+                Write_EEPROM_Register(DeviceHandle, &H62, &HFF, CType(&H0 + Sensitivity * 4 + CType(BridgeResistance, Double), Byte))
             ' Type 9 writes the same combined byte to register &H62 of the given channel, keeping
             ' that channel's bridge resistance.
             Case 9      'Mux, same as above but channel matters
@@ -1250,7 +1250,7 @@ Partial Public Class USB_DLL
                     Return ("Error")
                 End If
                 'The channel number does not matter
-                Write_EEPROM_Register(DeviceHandle, &H62, CByte(&HFF), CType(0 + CType(Sensitivity, Double) * 4 + BridgeResistance, Byte))
+                Write_EEPROM_Register(DeviceHandle, &H62, &HFF, CType(0 + CType(Sensitivity, Double) * 4 + BridgeResistance, Byte))
             ' Type 9 writes the combined byte to channel register &H62 for ChannelNumber, keeping
             ' that channel's sensitivity.
             Case 9      'Mux, same as above but channel matters
@@ -1340,7 +1340,7 @@ Partial Public Class USB_DLL
             Case 1, 2, 3, 4, 6, 7, 8, 11, 12, 13, 14, 16
                 'The device works for this command, uses standard channel
                 '   calibration software
-                Write_EEPROM_Register(DeviceHandle, &H6C, CByte(&HFF), CByte(Direction))
+                Write_EEPROM_Register(DeviceHandle, &H6C, &HFF, CByte(Direction))
             ' Type 9 writes the direction into channel register &H6C of ChannelNumber and reads no
             ' companion value first.
             Case 9
