@@ -12,19 +12,6 @@ Option Strict Off
 Option Explicit On
 Partial Public Class USB_DLL
 
-
-    'Rotation
-
-    'Virtual Mode
-
-    'Packet Variables
-
-
-    'EEPROM Variables
-
-    'Global Variable
-
-
 #Region "Data Logging"
     ''' <summary>
     ''' Sends the counter as two bytes with command &amp;H48 and expects a 12-byte reply echoing

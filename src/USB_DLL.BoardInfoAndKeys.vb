@@ -11,21 +11,6 @@ Imports CALMERA.ModuleFTD2XX
 Imports FTD2XX.Declaration
 Partial Public Class USB_DLL
 
-
-#Region " Variable Declaration "
-
-    'Send Variables
-
-    'Receive Varaibles
-
-    'Receive EEPROM
-
-    'Combine MSB and LSB
-
-
-#End Region
-
-
 #Region " Get Polarity "
     '------------------------------------------------------------------------------------------------------
     '-     This command gets the polarity of the TMD2 board.                                              -

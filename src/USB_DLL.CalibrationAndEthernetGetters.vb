@@ -8,20 +8,6 @@
 ' its bytes into the public Destination and Source fields and return "0" on success.
 Partial Public Class USB_DLL
 
-    'Dll to be used with USB_Device 
-
-    'Group 1 to be used with all connections
-
-    '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
-    'Group 2 to be used with a board that has a Wan Card
-
-    '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
-    'Group3 to be used for Virtual mode
-
-
-    '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
-    'Private Variables that need to be decleared only once for all sub or functions
-
     ''' <summary>
     ''' For every listed model the month sits in the Data3 byte of location 120. Board type 0 has no
     ''' stored date and returns "0".

@@ -9,28 +9,6 @@
 ' public calls return "0".
 Partial Public Class USB_DLL
 
-    '*****************
-    'Public Variables
-    '*****************
-
-
-
-    '*****************
-    'Private Variables
-    '*****************
-
-    '******************
-    'Packet information
-    '******************
-
-    '*******************************
-    'Read Write packet return status
-    '*******************************
-
-    '**************
-    'Current Device
-    '**************
-
     ''' <summary>
     ''' Requests one batch of readings, logs them and returns them as text. Each sample becomes a
     ''' row of sample number, batch count, value, three empty fields and the timestamp twice, each

@@ -11,8 +11,6 @@ Option Explicit On
 
 Partial Public Class USB_DLL
 
-    'Var
-
 #Region "FUNCTIONS"
 
     'Set Load Switch Function
