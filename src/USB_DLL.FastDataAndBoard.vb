@@ -51,8 +51,8 @@ Partial Public Class USB_DLL
             CurrentTime = System.DateTime.Now.ToString(DateTimeFormat.LongTimePattern)
             DateAndTime = System.DateTime.Now
 
-            ArrayCounter = (FastDataLoggingCounter(DeviceNumber, 0))
-            FastDataLoggingSampleNumber(DeviceNumber, 0, j) = (ArrayCounter)
+            ArrayCounter = FastDataLoggingCounter(DeviceNumber, 0)
+            FastDataLoggingSampleNumber(DeviceNumber, 0, j) = ArrayCounter
             FastDataLoggingNumberOfSamples(DeviceNumber, 0, j) = 1
             FastDataLoggingADCValue(DeviceNumber, 0, j) = VirtualNormalDataRequest
             FastDataLoggingDateAndTime(DeviceNumber, 0, j) = DateAndTime
@@ -67,7 +67,7 @@ Partial Public Class USB_DLL
             TempStr = TempStr + "" + DelimitedChar
             TempStr = TempStr + CStr(DateAndTime) + DelimitedChar
             TempStr = TempStr + CStr(DateAndTime) + DelimitedChar2
-            FastDataLoggingCounter(DeviceNumber, 0) = (FastDataLoggingCounter(DeviceNumber, 0)) + 1
+            FastDataLoggingCounter(DeviceNumber, 0) = FastDataLoggingCounter(DeviceNumber, 0) + 1
 
             ' The wait shrinks as the setting rises, from Delay2(400) for "0" to Delay2(1) for
             ' "15". SamplingRate is compared as text, so a value outside "0" to "15", or one such
@@ -225,8 +225,8 @@ Partial Public Class USB_DLL
                                         Data2 = FT_In_Buffer(4 + (3 * j))
                                         Data3 = FT_In_Buffer(5 + (3 * j))
 
-                                        ArrayCounter = (FastDataLoggingCounter(DeviceNumber, 0))
-                                        FastDataLoggingSampleNumber(DeviceNumber, 0, j) = (ArrayCounter)
+                                        ArrayCounter = FastDataLoggingCounter(DeviceNumber, 0)
+                                        FastDataLoggingSampleNumber(DeviceNumber, 0, j) = ArrayCounter
                                         ' The / operator gives a floating-point result, and
                                         ' storing it into a Byte rounds it when the byte count is
                                         ' not an exact multiple of the sample size.
@@ -245,7 +245,7 @@ Partial Public Class USB_DLL
                                         TempStr = TempStr + "" + DelimitedChar
                                         TempStr = TempStr + CStr(DateAndTime) + DelimitedChar
                                         TempStr = TempStr + CStr(DateAndTime) + DelimitedChar2
-                                        FastDataLoggingCounter(DeviceNumber, 0) = (FastDataLoggingCounter(DeviceNumber, 0)) + 1
+                                        FastDataLoggingCounter(DeviceNumber, 0) = FastDataLoggingCounter(DeviceNumber, 0) + 1
 
                                     Next
                                 ElseIf CDbl(Sampling_Rate_Setting) >= 14 Then
@@ -257,8 +257,8 @@ Partial Public Class USB_DLL
                                         Data1 = FT_In_Buffer(3 + (2 * j))
                                         Data2 = FT_In_Buffer(4 + (2 * j))
 
-                                        ArrayCounter = (FastDataLoggingCounter(DeviceNumber, 0))
-                                        FastDataLoggingSampleNumber(DeviceNumber, 0, j) = (ArrayCounter)
+                                        ArrayCounter = FastDataLoggingCounter(DeviceNumber, 0)
+                                        FastDataLoggingSampleNumber(DeviceNumber, 0, j) = ArrayCounter
                                         FastDataLoggingNumberOfSamples(DeviceNumber, 0, j) = ((PacketSizeReceived - 4) / 2)
                                         FastDataLoggingADCValue(DeviceNumber, 0, j) = Calculate_ADC_Value_Fast_Data_Request2(Data1, Data2)
                                         FastDataLoggingDateAndTime(DeviceNumber, 0, j) = DateAndTime
@@ -271,7 +271,7 @@ Partial Public Class USB_DLL
                                         TempStr = TempStr + "" + DelimitedChar
                                         TempStr = TempStr + CStr(DateAndTime) + DelimitedChar
                                         TempStr = TempStr + CStr(DateAndTime) + DelimitedChar2
-                                        FastDataLoggingCounter(DeviceNumber, 0) = (FastDataLoggingCounter(DeviceNumber, 0)) + 1
+                                        FastDataLoggingCounter(DeviceNumber, 0) = FastDataLoggingCounter(DeviceNumber, 0) + 1
 
                                     Next
 
@@ -286,8 +286,8 @@ Partial Public Class USB_DLL
                                         Data2 = FT_In_Buffer(4 + (3 * j))
                                         Data3 = FT_In_Buffer(5 + (3 * j))
 
-                                        ArrayCounter = (FastDataLoggingCounter(DeviceNumber, 0))
-                                        FastDataLoggingSampleNumber(DeviceNumber, 0, j) = (ArrayCounter)
+                                        ArrayCounter = FastDataLoggingCounter(DeviceNumber, 0)
+                                        FastDataLoggingSampleNumber(DeviceNumber, 0, j) = ArrayCounter
                                         FastDataLoggingNumberOfSamples(DeviceNumber, 0, j) = ((PacketSizeReceived - 4) / 3)
                                         FastDataLoggingADCValue(DeviceNumber, 0, j) = Calculate_ADC_Value_Fast_Data_Request(Data1, Data2, Data3)
                                         FastDataLoggingDateAndTime(DeviceNumber, 0, j) = DateAndTime
@@ -300,7 +300,7 @@ Partial Public Class USB_DLL
                                         TempStr = TempStr + "" + DelimitedChar
                                         TempStr = TempStr + CStr(DateAndTime) + DelimitedChar
                                         TempStr = TempStr + CStr(DateAndTime) + DelimitedChar2
-                                        FastDataLoggingCounter(DeviceNumber, 0) = (FastDataLoggingCounter(DeviceNumber, 0)) + 1
+                                        FastDataLoggingCounter(DeviceNumber, 0) = FastDataLoggingCounter(DeviceNumber, 0) + 1
 
                                     Next
                                 ElseIf CDbl(Sampling_Rate_Setting) >= 13 Then
@@ -308,8 +308,8 @@ Partial Public Class USB_DLL
                                         Data1 = FT_In_Buffer(3 + (2 * j))
                                         Data2 = FT_In_Buffer(4 + (2 * j))
 
-                                        ArrayCounter = (FastDataLoggingCounter(DeviceNumber, 0))
-                                        FastDataLoggingSampleNumber(DeviceNumber, 0, j) = (ArrayCounter)
+                                        ArrayCounter = FastDataLoggingCounter(DeviceNumber, 0)
+                                        FastDataLoggingSampleNumber(DeviceNumber, 0, j) = ArrayCounter
                                         FastDataLoggingNumberOfSamples(DeviceNumber, 0, j) = ((PacketSizeReceived - 4) / 2)
                                         FastDataLoggingADCValue(DeviceNumber, 0, j) = Calculate_ADC_Value_Fast_Data_Request2(Data1, Data2)
                                         FastDataLoggingDateAndTime(DeviceNumber, 0, j) = DateAndTime
@@ -322,7 +322,7 @@ Partial Public Class USB_DLL
                                         TempStr = TempStr + "" + DelimitedChar
                                         TempStr = TempStr + CStr(DateAndTime) + DelimitedChar
                                         TempStr = TempStr + CStr(DateAndTime) + DelimitedChar2
-                                        FastDataLoggingCounter(DeviceNumber, 0) = (FastDataLoggingCounter(DeviceNumber, 0)) + 1
+                                        FastDataLoggingCounter(DeviceNumber, 0) = FastDataLoggingCounter(DeviceNumber, 0) + 1
 
                                     Next
 
@@ -335,8 +335,8 @@ Partial Public Class USB_DLL
                                     Data2 = FT_In_Buffer(4 + (3 * j))
                                     Data3 = FT_In_Buffer(5 + (3 * j))
 
-                                    ArrayCounter = (FastDataLoggingCounter(DeviceNumber, 0))
-                                    FastDataLoggingSampleNumber(DeviceNumber, 0, j) = (ArrayCounter)
+                                    ArrayCounter = FastDataLoggingCounter(DeviceNumber, 0)
+                                    FastDataLoggingSampleNumber(DeviceNumber, 0, j) = ArrayCounter
                                     FastDataLoggingNumberOfSamples(DeviceNumber, 0, j) = ((PacketSizeReceived - 4) / 3)
                                     FastDataLoggingADCValue(DeviceNumber, 0, j) = Calculate_ADC_Value_Fast_Data_Request(Data1, Data2, Data3)
                                     FastDataLoggingDateAndTime(DeviceNumber, 0, j) = DateAndTime
@@ -349,7 +349,7 @@ Partial Public Class USB_DLL
                                     TempStr = TempStr + "" + DelimitedChar
                                     TempStr = TempStr + CStr(DateAndTime) + DelimitedChar
                                     TempStr = TempStr + CStr(DateAndTime) + DelimitedChar2
-                                    FastDataLoggingCounter(DeviceNumber, 0) = (FastDataLoggingCounter(DeviceNumber, 0)) + 1
+                                    FastDataLoggingCounter(DeviceNumber, 0) = FastDataLoggingCounter(DeviceNumber, 0) + 1
 
                                 Next
                             ' Type 9 samples start with a channel byte that indexes the counter
@@ -368,7 +368,7 @@ Partial Public Class USB_DLL
 
                                         ArrayCounter = FastDataLoggingCounter(DeviceNumber, Data1)
 
-                                        FastDataLoggingSampleNumber(DeviceNumber, Data1, j) = (ArrayCounter)
+                                        FastDataLoggingSampleNumber(DeviceNumber, Data1, j) = ArrayCounter
                                         FastDataLoggingNumberOfSamples(DeviceNumber, Data1, j) = ((PacketSizeReceived - 4) / 4)
                                         FastDataLoggingADCValue(DeviceNumber, Data1, j) = Calculate_ADC_Value_Fast_Data_Request(Data2, Data3, Data4)
                                         FastDataLoggingDateAndTime(DeviceNumber, Data1, j) = DateAndTime
@@ -382,7 +382,7 @@ Partial Public Class USB_DLL
                                         TempStr = TempStr + "" + DelimitedChar
                                         TempStr = TempStr + CStr(DateAndTime) + DelimitedChar
                                         TempStr = TempStr + CStr(DateAndTime) + DelimitedChar2
-                                        FastDataLoggingCounter(DeviceNumber, Data1) = (FastDataLoggingCounter(DeviceNumber, Data1)) + 1
+                                        FastDataLoggingCounter(DeviceNumber, Data1) = FastDataLoggingCounter(DeviceNumber, Data1) + 1
 
                                     Next
                                 ElseIf CDbl(Sampling_Rate_Setting) >= 14 Then
@@ -395,7 +395,7 @@ Partial Public Class USB_DLL
 
                                         ArrayCounter = FastDataLoggingCounter(DeviceNumber, Data1)
 
-                                        FastDataLoggingSampleNumber(DeviceNumber, Data1, j) = (ArrayCounter)
+                                        FastDataLoggingSampleNumber(DeviceNumber, Data1, j) = ArrayCounter
                                         FastDataLoggingNumberOfSamples(DeviceNumber, Data1, j) = ((PacketSizeReceived - 4) / 3)
                                         FastDataLoggingADCValue(DeviceNumber, Data1, j) = Calculate_ADC_Value_Fast_Data_Request2(Data2, Data3)
                                         FastDataLoggingDateAndTime(DeviceNumber, Data1, j) = DateAndTime
@@ -409,7 +409,7 @@ Partial Public Class USB_DLL
                                         TempStr = TempStr + "" + DelimitedChar
                                         TempStr = TempStr + CStr(DateAndTime) + DelimitedChar
                                         TempStr = TempStr + CStr(DateAndTime) + DelimitedChar2
-                                        FastDataLoggingCounter(DeviceNumber, Data1) = (FastDataLoggingCounter(DeviceNumber, Data1)) + 1
+                                        FastDataLoggingCounter(DeviceNumber, Data1) = FastDataLoggingCounter(DeviceNumber, Data1) + 1
                                     Next
 
                                 End If
