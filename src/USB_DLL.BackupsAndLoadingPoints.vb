@@ -1,6 +1,6 @@
 ' Runs a request-and-reply packet exchange with sensor boards through FTDI D2XX handles, and turns
 ' the replies into calibration values, logged samples and rotation readings, all returned as
-' strings. Each device method converts the handle string to FT_HANDLE and fills the shared packet
+' strings. Each device method converts the handle string to FT_Handle and fills the shared packet
 ' fields: packet number, size, command, data bytes, end marker and the expected reply header. It
 ' then calls WritePacket and ReadPacket, and decodes Data1 to Data8 only when WriteStatus and
 ' ReadStatus both read "Finished". Calibration and backup methods first call Get_Version_of_Board,
@@ -49,7 +49,7 @@ Partial Public Class USB_DLL
 
 
         ' CInt on a non-numeric handle string throws instead of returning "Error".
-        FT_HANDLE = CInt(DeviceHandle)
+        FT_Handle = CInt(DeviceHandle)
 
         'Create Write Packet for Get_Data_Logging
         NextPacketNumber()
@@ -140,7 +140,7 @@ Partial Public Class USB_DLL
             Exit Function
         End If
 
-        FT_HANDLE = CInt(DeviceHandle)
+        FT_Handle = CInt(DeviceHandle)
 
         ' The packet number is advanced once before the branch, and the expected reply number is
         ' copied from it, so the reply must carry the same number.
@@ -239,7 +239,7 @@ Partial Public Class USB_DLL
             Exit Function
         End If
 
-        FT_HANDLE = CInt(DeviceHandle)
+        FT_Handle = CInt(DeviceHandle)
 
         NextPacketNumber()
 
@@ -314,7 +314,7 @@ Partial Public Class USB_DLL
 
         Get_Rotation_Values = ""
 
-        FT_HANDLE = CInt(DeviceHandle)
+        FT_Handle = CInt(DeviceHandle)
 
         NextPacketNumber()
         PacketNumber = PacketNumber
