@@ -18,7 +18,7 @@ Partial Public Class USB_DLL
     Public Function Fast_Data_Request(ByVal DeviceHandle As String, ByVal DelimitedStyle As Integer, ByVal DeviceNumber As Integer, ByVal BoardType As String, ByVal SamplingRate As String, ByVal FirmwareVersion As String, Optional ByVal ChannelNumber As Byte = 0) As String
 
         Dim j As Integer
-        Dim TempStr As String
+        Dim TempStr As String = ""
         Dim DelimitedChar As String = ""
         Dim DelimitedChar2 As String = ""
 
